@@ -208,7 +208,7 @@ Partial Class Form1
 		'
 		Me.Button_SearchAllSlave.Location = New System.Drawing.Point(13, 127)
 		Me.Button_SearchAllSlave.Name = "Button_SearchAllSlave"
-		Me.Button_SearchAllSlave.Size = New System.Drawing.Size(149, 20)
+		Me.Button_SearchAllSlave.Size = New System.Drawing.Size(149, 23)
 		Me.Button_SearchAllSlave.TabIndex = 11
 		Me.Button_SearchAllSlave.Text = "Search All Slaves"
 		'
@@ -223,7 +223,7 @@ Partial Class Form1
 		'
 		Me.Button_GetAllSlaveInfo.Location = New System.Drawing.Point(226, 127)
 		Me.Button_GetAllSlaveInfo.Name = "Button_GetAllSlaveInfo"
-		Me.Button_GetAllSlaveInfo.Size = New System.Drawing.Size(165, 20)
+		Me.Button_GetAllSlaveInfo.Size = New System.Drawing.Size(165, 23)
 		Me.Button_GetAllSlaveInfo.TabIndex = 13
 		Me.Button_GetAllSlaveInfo.Text = "Get All Slave Information"
 		'
