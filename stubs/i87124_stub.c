@@ -85,6 +85,15 @@ static connection_t *connection(card_t *c, uint8_t mac, uint8_t type)
     return type < CONTYPES && c->dev[mac].added && c->dev[mac].con[type].added ? &c->dev[mac].con[type] : NULL;
 }
 
+/* The scan list's connection of that type for a device, as every I/O call needs it. */
+static uint32_t io_connection(uint8_t slot, uint8_t mac, uint8_t type, connection_t **k)
+{
+    uint32_t err = check(slot, mac);
+    if (err) return err;
+    *k = connection(&cards[slot], mac, type);
+    return *k ? 0 : ERR_NOT_IN_SCANLIST;
+}
+
 /* Copies the connections of one device (mac >= 0) or of the whole scan list into the lists. */
 static uint16_t list_connections(card_t *c, int mac, uint8_t *macs, uint8_t *types, uint16_t *in, uint16_t *out, uint16_t *epr)
 {
@@ -498,10 +507,9 @@ uint32_t I87124_GetExplicitMSGRespValue(uint8_t cSlot, uint8_t DesMACID, uint16_
 
 uint32_t I87124_WriteOutputData(uint8_t cSlot, uint8_t DesMACID, uint8_t ConType, uint16_t IOLen, uint8_t *IODATA)
 {
-    uint32_t err = check(cSlot, DesMACID);
+    connection_t *k;
+    uint32_t err = io_connection(cSlot, DesMACID, ConType, &k);
     if (err) return err;
-    connection_t *k = connection(&cards[cSlot], DesMACID, ConType);
-    if (!k) return ERR_NOT_IN_SCANLIST;
     if (!cards[cSlot].dev[DesMACID].started) return ERR_DEVICE_STOPPED;
     if (IOLen > k->out_len) return ERR_OUT_OF_RANGE;
     memcpy(k->out, IODATA, IOLen);
@@ -511,10 +519,9 @@ uint32_t I87124_WriteOutputData(uint8_t cSlot, uint8_t DesMACID, uint8_t ConType
 
 uint32_t I87124_ReadbackOutputData(uint8_t cSlot, uint8_t DesMACID, uint8_t ConType, uint16_t *IOLen, uint8_t *IODATA)
 {
-    uint32_t err = check(cSlot, DesMACID);
+    connection_t *k;
+    uint32_t err = io_connection(cSlot, DesMACID, ConType, &k);
     if (err) return err;
-    connection_t *k = connection(&cards[cSlot], DesMACID, ConType);
-    if (!k) return ERR_NOT_IN_SCANLIST;
     *IOLen = k->written;
     memcpy(IODATA, k->out, k->written);
     return 0;
@@ -522,10 +529,10 @@ uint32_t I87124_ReadbackOutputData(uint8_t cSlot, uint8_t DesMACID, uint8_t ConT
 
 uint32_t I87124_ReadInputData(uint8_t cSlot, uint8_t DesMACID, uint8_t ConType, uint16_t *IOLen, uint8_t *IODATA)
 {
+    connection_t *k;
     uint32_t err = I87124_GetSlaveStatus(cSlot, DesMACID);
+    if (!err) err = io_connection(cSlot, DesMACID, ConType, &k);
     if (err) return err;
-    connection_t *k = connection(&cards[cSlot], DesMACID, ConType);
-    if (!k) return ERR_NOT_IN_SCANLIST;
     *IOLen = k->in_len;
     memset(IODATA, 0, k->in_len);
     memcpy(IODATA, k->out, k->written < k->in_len ? k->written : k->in_len);
