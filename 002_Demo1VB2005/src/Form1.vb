@@ -57,7 +57,11 @@ Public Class Form1
         Dim masterID As UInt32 = 0
         Dim retVal As UInt32 = 0
 
-        ' With nothing selected the index is -1, and CByte throws an OverflowException.
+        If ComboBox_MasterID.SelectedIndex < 0 Then
+            MessageBox.Show("Please select a Master ID!")
+            Return
+        End If
+
         masterID = CByte(ComboBox_MasterID.SelectedIndex)
 
         retVal = I87124SDK.I87124_SetMasterMACID(ComboBox_Slot.SelectedIndex, masterID)
@@ -89,6 +93,11 @@ Public Class Form1
     Private Sub Button_SetBaudRate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_SetBaudRate.Click
         Dim baudRate As UInt32 = 0
         Dim retVal As UInt32 = 0
+
+        If ComboBox_BaudRate.SelectedIndex < 0 Then
+            MessageBox.Show("Please select a Baud Rate!")
+            Return
+        End If
 
         baudRate = CByte(ComboBox_BaudRate.SelectedIndex)
 

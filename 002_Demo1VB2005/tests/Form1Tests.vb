@@ -39,8 +39,11 @@ Public Class Form1Tests
                 Next
             End Sub
         closer.Start()
-        Find(Of Button)(name).PerformClick()
-        closer.Stop()
+        Try
+            Find(Of Button)(name).PerformClick()
+        Finally
+            closer.Stop()
+        End Try
         Return text
     End Function
 
@@ -71,6 +74,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub SetMasterIDSetsTheSelectedID()
+        Assert.Equal("Please select a Master ID!", Click("Button_SetMasterID"))
+
         Find(Of ComboBox)("ComboBox_MasterID").SelectedIndex = 12
         Assert.Equal("Set Master ID OK!", Click("Button_SetMasterID"))
         Assert.Equal(12UI, I87124SDK.I87124_GetMasterMACID(0))
@@ -91,6 +96,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub SetBaudRateSetsTheSelectedRate()
+        Assert.Equal("Please select a Baud Rate!", Click("Button_SetBaudRate"))
+
         Find(Of ComboBox)("ComboBox_BaudRate").SelectedIndex = 2
         Assert.Equal("Set BaudRate OK!", Click("Button_SetBaudRate"))
         Assert.Equal(2UI, I87124SDK.I87124_GetBaudRate(0))
