@@ -26,7 +26,7 @@ Public Class Form1
         I87124_DotNET.I87124SDK.I87124_CloseModule()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_GetFirmwareVer.Click
+    Private Sub Button_GetFirmwareVer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_GetFirmwareVer.Click
         Dim version As UInt32 = 0
 
         version = I87124SDK.I87124_GetFirmwareVersion(ComboBox_Slot.SelectedIndex)
