@@ -135,8 +135,8 @@ Public Class Form1
         Dim slaveCount As UInt16
         ' VB array bounds are inclusive, so each buffer holds 129 entries; only the first
         ' slaveCount are read.
-        Dim ioLen(128) As UInt16
-        Dim pollModeInputLen(128) As UInt16
+        Dim outputLen(128) As UInt16
+        Dim inputLen(128) As UInt16
         Dim macIDByte() As Byte = New Byte(128) {}
         Dim ioType(128) As Byte
         Dim retVal As UInt32 = 0
@@ -157,7 +157,7 @@ Public Class Form1
         End If
 
         ' The four arrays are filled in parallel: one index is one slave.
-        retVal = I87124SDK.I87124_GetSearchedDevices(ComboBox_Slot.SelectedIndex, slaveCount, macIDByte, ioType, pollModeInputLen, ioLen)
+        retVal = I87124SDK.I87124_GetSearchedDevices(ComboBox_Slot.SelectedIndex, slaveCount, macIDByte, ioType, inputLen, outputLen)
 
         If retVal <> 0 Then
             MessageBox.Show("There is an error!(" & retVal & ")!")
@@ -174,13 +174,13 @@ Public Class Form1
                 Case 0
                     ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Explicit  ,    00    ,  00")
                 Case 1
-                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Poll  ,  " & pollModeInputLen(index) & ",  " & ioLen(index))
+                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Poll  ,  " & inputLen(index) & ",  " & outputLen(index))
                 Case 2
-                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Strobe  ,  " & pollModeInputLen(index) & ",  " & ioLen(index))
+                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Strobe  ,  " & inputLen(index) & ",  " & outputLen(index))
                 Case 3
-                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  COS  ,  " & pollModeInputLen(index) & ",  " & ioLen(index))
+                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  COS  ,  " & inputLen(index) & ",  " & outputLen(index))
                 Case 4
-                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Cyclic  ,  " & pollModeInputLen(index) & ",  " & ioLen(index))
+                    ListBox_AllSlave.Items.Add(macIDByte(index) & ",  Cyclic  ,  " & inputLen(index) & ",  " & outputLen(index))
                 ' An unknown I/O type adds no row for that slave.
                 Case Else
             End Select
