@@ -4,9 +4,9 @@ export LD_LIBRARY_PATH := $(CURDIR)/stubs
 export I87124_BUS := $(CURDIR)/stubs/bus.txt
 SCREEN = $(if $(DISPLAY),,xvfb-run -a)
 RUNNER = $(or $(NUGET_PACKAGES),$(HOME)/.nuget/packages)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
-TESTS = 001_I87124CSharpCE6/tests/bin/Debug/net48/I87124_CSharp_CE6.Tests.dll \
-        003_I87124DotNET/tests/bin/Debug/net48/I87124_DotNET.Tests.dll \
-        002_Demo1VB2005/tests/bin/Debug/net48/Demo1VB2005.Tests.dll
+TESTS = I87124_CSharp_CE6/tests/bin/Debug/net48/I87124_CSharp_CE6.Tests.dll \
+        I87124_DotNET/tests/bin/Debug/net48/I87124_DotNET.Tests.dll \
+        Demo1_VB2005/tests/bin/Debug/net48/Demo1VB2005.Tests.dll
 
 .PHONY: test demo
 
@@ -14,11 +14,11 @@ stubs/%.dll: stubs/i87124_stub.c
 	gcc -Wall -shared -fPIC -o $@ $<
 
 test: stubs/I87124_eVC.dll stubs/I87124_VCPP.dll
-	dotnet build 001_I87124CSharpCE6/tests
-	dotnet build 003_I87124DotNET/tests
-	dotnet build 002_Demo1VB2005/tests
+	dotnet build I87124_CSharp_CE6/tests
+	dotnet build I87124_DotNET/tests
+	dotnet build Demo1_VB2005/tests
 	xvfb-run -a mono $(RUNNER) $(TESTS) -parallel none
 
 demo: stubs/I87124_eVC.dll
-	dotnet build 002_Demo1VB2005/src
-	$(SCREEN) mono 002_Demo1VB2005/src/bin/Debug/net48/Demo1VB2005.exe
+	dotnet build Demo1_VB2005/src
+	$(SCREEN) mono Demo1_VB2005/src/bin/Debug/net48/Demo1VB2005.exe
